@@ -39,6 +39,10 @@ Public Class StartingForm
 
     End Sub
 
+    Sub StartingForm_FormClosed(sender As System.Object, e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        MyUSB.DisconnectUsbDevice()
+    End Sub
+
 #End Region
 
 #Region "BootloadWorker procedure"

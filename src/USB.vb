@@ -238,11 +238,11 @@ Public Class ApplicationState
     ''' <summary>
     ''' The setter does not call UpdateVisualElements, so cable state never changes the buttons.
     ''' </summary>
-    Public Property USBCableConnected As String
+    Public Property USBCableConnected As Boolean
         Get
             Return VarUSBCableConnected
         End Get
-        Set(ByVal value As String)
+        Set(ByVal value As Boolean)
             VarUSBCableConnected = value
         End Set
     End Property
