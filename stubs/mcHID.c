@@ -141,7 +141,7 @@ static void wifi_command(const char *command)
 {
     static char out[8192];
     char name[128], password[128], *dot;
-    const char *p;
+    const char *p, *failure = "ERROR";
     int n = 0, channel, encryption, ok = 0;
     struct board b;
     FILE *log = fopen(board_path(".log"), "a");
@@ -173,13 +173,9 @@ static void wifi_command(const char *command)
             for (int i = 0; i < b.networks; i++)
                 if (!strcmp(name, b.name[i]) && !strcmp(password, b.password[i]))
                     joined = 1;
-        if (joined)
-            n += snprintf(out + n, sizeof out - n, "WIFI CONNECTED\r\nWIFI GOT IP\r\n");
-        else
-            n += snprintf(out + n, sizeof out - n, "+CWJAP:2\r\n\r\nFAIL\r\n");
+        n += snprintf(out + n, sizeof out - n, joined ? "WIFI CONNECTED\r\nWIFI GOT IP\r\n" : "+CWJAP:2\r\n");
         ok = joined;
-        if (!joined)
-            goto send;
+        failure = "FAIL";
     } else if (!strcmp(command, "AT+CIPSTA_CUR?") && joined) {
         strcpy(name, b.station_ip);
         if ((dot = strrchr(name, '.')))
@@ -193,8 +189,7 @@ static void wifi_command(const char *command)
             sscanf(p, ",%d,%d", &channel, &encryption) == 2)
             ok = encryption != 1 && (encryption == 0 || strlen(password) >= 8);
     }
-    n += snprintf(out + n, sizeof out - n, ok ? "\r\nOK\r\n" : "\r\nERROR\r\n");
-send:
+    n += snprintf(out + n, sizeof out - n, "\r\n%s\r\n", ok ? "OK" : failure);
     send_stream(out, n);
 }
 

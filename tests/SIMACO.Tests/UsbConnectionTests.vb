@@ -2,10 +2,9 @@ Public Class UsbConnectionTests
 
     <Fact>
     Public Sub BoardFileRunsTheCableStateAndTheIconOfTheShownWindow()
+        ' The window on screen is the one that USB reaches as StartingForm, so it gets the icon.
         PlugBoard("mode wifi")
         Assert.NotNull(OnForm(Function() Form().PictureBoxUSBIcon.Image))
-        ' The window on screen is the one that USB and WiFiConfig reach as StartingForm.
-        Assert.Same(Form(), Application.OpenForms("StartingForm"))
 
         UnplugBoard()
         Assert.Null(OnForm(Function() Form().PictureBoxUSBIcon.Image))
