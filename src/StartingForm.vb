@@ -285,7 +285,7 @@ Public Class StartingForm
                 HexFileLoaded = False
                 Dim strFilename As String = Path.GetFileName(CmdOpen.FileName)
 
-                Dim r As New StreamReader(CmdOpen.FileName)
+                Using r As New StreamReader(CmdOpen.FileName)
                 Dim Line As String
                 Dim ListCount As Integer = 0        'placeholder just to automate for cycle require count var
                 ' Always makes 30000 ReadLine calls. Past end of file ReadLine returns Nothing,
@@ -296,6 +296,7 @@ Public Class StartingForm
                         List.Add(Line)
                     End If
                 Next
+                End Using
                 ' Any exception from reading or parsing goes to the Catch, which marks the file as
                 ' not loaded.
                 MyBootloadFileParser.OpenHexFile(List)

@@ -14,8 +14,8 @@ Public Class WiFiConfig
     Private MyApplicationState As ApplicationState = New ApplicationState
 
     ''' <summary>
-    ''' Bound 50 gives 51 slots. A slot's index is the position of the piece in the split reply, so
-    ''' found names can have empty slots between them.
+    ''' Bound 50 gives 51 slots; a reply with more pieces raises the bound. A slot's index is the
+    ''' position of the piece in the split reply, so found names can have empty slots between them.
     ''' </summary>
     Private RoutersList(50) As String
 
@@ -110,6 +110,7 @@ Public Class WiFiConfig
             'Then take the data out of the receive buffer
             ResponseFromWifi = USB.DataFromUSBWiFiConfig
             CurrentAPs = ResponseFromWifi.Split(CurrentAPSeparator, StringSplitOptions.RemoveEmptyEntries)
+            ReDim Preserve RoutersList(Math.Max(50, CurrentAPs.Length - 1))
 
             '
             'For every entry from the CurrentAPs get access point name
@@ -127,10 +128,11 @@ Public Class WiFiConfig
                     ' The piece now starts with CWLAP:(; dropping 10 characters also removes a
                     ' one-digit encryption field, its comma and the quote. Example:
                     ' CWLAP:(3,"Net1",-60 becomes Net1",-60, then is cut at the quote to Net1.
-                    CurrentAPs(Index) = Microsoft.VisualBasic.Right(CurrentAPs(Index), Microsoft.VisualBasic.Len(CurrentAPs(Index)) - 10)
+                    CurrentAPs(Index) = Microsoft.VisualBasic.Right(CurrentAPs(Index), Math.Max(Microsoft.VisualBasic.Len(CurrentAPs(Index)) - 10, 0))
                     ParseIndex = CurrentAPs(Index).IndexOf("""")
-                    ' A name containing a quote is cut at that quote.
-                    CurrentAPs(Index) = Microsoft.VisualBasic.Left(CurrentAPs(Index), ParseIndex)
+                    ' A name containing a quote is cut at that quote. A piece with no closing quote (a
+                    ' partly received line, or a name cut at a "+") gives no name.
+                    CurrentAPs(Index) = Microsoft.VisualBasic.Left(CurrentAPs(Index), Math.Max(ParseIndex, 0))
                     RoutersList(Index) = CurrentAPs(Index)
                 End If
             Next Index
@@ -442,6 +444,9 @@ Public Class WiFiConfig
         ' the buttons are enabled again in every case.
         MyApplicationState.RouterSearchActive = False
         MyApplicationState.WifiConfigUsbStationOrApActive = False
+        If e.Error IsNot Nothing Then
+            WiFiConfigWorker_ProgressChanged(sender, New ProgressChangedEventArgs(If(WiFiConfigState = 1, 13, 1), Nothing))
+        End If
     End Sub
 
 End Class

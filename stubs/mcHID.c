@@ -31,7 +31,7 @@
 #define INFO_PACKET_MARK 0x49   /* BootloadFileParser.InfoPacketMark */
 #define ERASE_COMMAND 0x45      /* BootloadFileParser.EraseCommand */
 #define FLASH_SIZE 0x20000
-#define MAX_NETWORKS 16
+#define MAX_NETWORKS 64
 
 struct board {
     int wifi, version, networks;

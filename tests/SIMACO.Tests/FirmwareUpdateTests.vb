@@ -67,11 +67,33 @@ Public Class FirmwareUpdateTests
         OnForm(Sub() Form().HexFileLoaded = True)
     End Sub
 
+    ''' <summary>
+    ''' Picks the file in the program's own open dialog, reached through the fields of Mono's dialog.
+    ''' </summary>
+    Private Shared Sub ChooseInForm(ByVal FileName As String)
+        Form().BeginInvoke(Sub() Form().ButtonChooseHexFile_Click(Nothing, EventArgs.Empty))
+        Dim Dialog As Object = Nothing
+        WaitFor(Function()
+                    Dim Shown As Form = OnForm(Function() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f IsNot Form()))
+                    If Shown IsNot Nothing Then Dialog = Shown.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Shown)
+                    Return Dialog IsNot Nothing
+                End Function)
+        Dim Field As Func(Of String, Object) = Function(Name) GetType(FileDialog).GetField(Name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Dialog)
+        OnForm(Sub()
+                   CType(Field("fileNameComboBox"), ComboBox).Text = FileName
+                   CType(Field("openSaveButton"), Button).PerformClick()
+               End Sub)
+        WaitFor(Function() OnForm(Function() Form().LabelHexFileName.Text = Path.GetFileName(FileName)))
+    End Sub
+
     <Fact>
     Public Sub ProgrammingWritesTheImageIntoTheBoardFlash()
         Dim Image As Byte() = Nothing
         PlugBoard("mode bootloader", "bootloader_version 45")
-        LoadIntoForm(HexFile(Image))
+        File.WriteAllLines(BoardFile & ".hex", HexFile(Image))
+        ChooseInForm(BoardFile & ".hex")
+        ' The chosen file has been closed again, so it can be opened alone.
+        File.Open(BoardFile & ".hex", FileMode.Open, FileAccess.ReadWrite, FileShare.None).Dispose()
         Dim Progress As New List(Of Integer)
         OnForm(Sub() Form().ButtonProgramFirmware_Click(Nothing, EventArgs.Empty))
         WaitFor(Function()

@@ -10,7 +10,8 @@ Public Class WiFiConfigTests
 
     <Fact>
     Public Sub SearchListsTheNetworksWithTimedInfoLines()
-        PlugBoard("mode wifi", "network Net1 secret123", "network Home pass4567")
+        ' A "+" in a name cuts its reply line, so that name is left out and the search goes on.
+        PlugBoard("mode wifi", "network Net1 secret123", "network Net+2 pass", "network Home pass4567")
         OnForm(Sub() Form().ButtonFindAP_Click(Nothing, EventArgs.Empty))
         Assert.Equal({False, False, False, False}, ButtonsEnabled())
         WaitFor(Function() InfoText().Contains("access points found."))
