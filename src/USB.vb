@@ -37,26 +37,23 @@ Public Class USB
     Public Sub OnPlugged(ByVal pHandle As Integer)
         ' Only the device with this vendor ID and product ID 1 changes the icon and the connection
         ' state.
-        If (HIDDLLInterface.hidGetVendorID(pHandle) = VendorID And HIDDLLInterface.hidGetProductID(pHandle) = 1) Then
+        If (HIDDLLInterface.hidGetVendorID(pHandle) = VendorID And HIDDLLInterface.hidGetProductID(pHandle) = ProductID) Then
             StartingForm.PictureBoxUSBIcon.Image = My.Resources.other_usb_symbol
             MyApplicationState.USBCableConnected = True
         End If
     End Sub
 
     Public Sub OnUnplugged(ByVal pHandle As Integer)
-        If (HIDDLLInterface.hidGetVendorID(pHandle) = VendorID And HIDDLLInterface.hidGetProductID(pHandle) = 1) Then
+        If (HIDDLLInterface.hidGetVendorID(pHandle) = VendorID And HIDDLLInterface.hidGetProductID(pHandle) = ProductID) Then
             ' Read notification is turned off for the device before its state is cleared.
-            HIDDLLInterface.hidSetReadNotify(HIDDLLInterface.hidGetHandle(VendorID, 1), False)
+            HIDDLLInterface.hidSetReadNotify(HIDDLLInterface.hidGetHandle(VendorID, ProductID), False)
             StartingForm.PictureBoxUSBIcon.Image = Nothing
             MyApplicationState.USBCableConnected = False
         End If
     End Sub
 
     Public Sub OnChanged()
-        Dim h As Integer = 0
-
-        h = HIDDLLInterface.hidGetHandle(VendorID, 1)
-        HIDDLLInterface.hidSetReadNotify(HIDDLLInterface.hidGetHandle(VendorID, 1), True)
+        HIDDLLInterface.hidSetReadNotify(HIDDLLInterface.hidGetHandle(VendorID, ProductID), True)
     End Sub
 
     Public Sub OnRead(ByVal pHandle As Integer)
@@ -64,7 +61,7 @@ Public Class USB
 
         ' Byte 0 of the report is skipped; bytes 1 to 64 are the payload.
         If (HIDDLLInterface.hidRead(pHandle, BufferIn(0))) Then
-            For index = 1 To 64
+            For index = 1 To BufferInSize
                 ' Every byte, zero padding included, is appended as a character, so a short reply
                 ' leaves trailing null characters in the string.
                 DataFromUSBWiFiConfig = DataFromUSBWiFiConfig + Convert.ToChar(BufferIn(index))
@@ -134,7 +131,7 @@ Public Class USB
                 BufferOut(InputDataCounter) = Convert.ToByte(DataToUSB.Chars(DataToUSBVar + InputDataCounter - 1))
             Next InputDataCounter
 
-            Call HIDDLLInterface.hidWriteEx(VendorID, 1, BufferOut(0))
+            Call HIDDLLInterface.hidWriteEx(VendorID, ProductID, BufferOut(0))
         Next Index
     End Sub
 
@@ -164,7 +161,7 @@ Public Class USB
 
             '
             'then call write
-            Call HIDDLLInterface.hidWriteEx(VendorID, 1, BufferOut(0))
+            Call HIDDLLInterface.hidWriteEx(VendorID, ProductID, BufferOut(0))
         Next HidTransactionsCounter
     End Sub
 End Class
