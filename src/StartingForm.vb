@@ -60,7 +60,7 @@ Public Class StartingForm
 
         While BootWorkerPacketsCount < MyBootloadFileParser.TotalPacketsAmount
             Try
-                Dim SinglePacket(447) As Byte
+                Dim SinglePacket(BootloadFileParser.PacketSize - 1) As Byte
                 ' Bytes 62 and 63 are preset to different values before each packet, so the wait
                 ' loop below only passes once the device reply has overwritten them to be equal.
                 ' Leftover equal values from the previous packet cannot pass.
@@ -74,7 +74,7 @@ Public Class StartingForm
                 End If
 
                 If BootWorkerPacketsCount = 0 Then  'load info packet with total packets amount, pages amount, etc.....
-                    For i As UInteger = 0 To 447
+                    For i As UInteger = 0 To BootloadFileParser.PacketSize - 1
                         SinglePacket(i) = MyBootloadFileParser.InfoPacket(i)
                     Next
                     MyUSB.USBWriteBootload(SinglePacket)
@@ -99,7 +99,7 @@ Public Class StartingForm
                         Throw New Exception("An exception has occurred.")
                     End If
                 ElseIf BootWorkerPacketsCount = 1 Then 'start packet
-                    For i As UInteger = 0 To 447
+                    For i As UInteger = 0 To BootloadFileParser.PacketSize - 1
                         SinglePacket(i) = MyBootloadFileParser.StartPacket(i)
                     Next
                     MyUSB.USBWriteBootload(SinglePacket)
@@ -118,7 +118,7 @@ Public Class StartingForm
                     Thread.Sleep(5 + (MyBootloadFileParser.PagesAmount * 40)) 'based on testing that how long does bootloader need to get ready
 
                 ElseIf (BootWorkerPacketsCount > 1) And (BootWorkerPacketsCount <= (MyBootloadFileParser.TotalPacketsAmount - 2)) Then ' firmware data packets cycle
-                    For i As UInteger = 0 To 447
+                    For i As UInteger = 0 To BootloadFileParser.PacketSize - 1
                         SinglePacket(i) = MyBootloadFileParser.DataPackets(BootWorkerPacketsCount - 2, i)
                     Next
                     MyUSB.USBWriteBootload(SinglePacket)
@@ -139,7 +139,7 @@ Public Class StartingForm
                     End If
 
                 ElseIf BootWorkerPacketsCount = MyBootloadFileParser.TotalPacketsAmount - 1 Then    ' last, packet - just check if flash is not empty and packet with info was sent well
-                    For i As UInteger = 0 To 447
+                    For i As UInteger = 0 To BootloadFileParser.PacketSize - 1
                         SinglePacket(i) = MyBootloadFileParser.InfoPacket(i)
                     Next
                     MyUSB.USBWriteBootload(SinglePacket)
@@ -275,7 +275,7 @@ Public Class StartingForm
     Sub ButtonChooseHexFile_Click(sender As System.Object, e As System.EventArgs) Handles ButtonChooseHexFile.Click
 
         Try
-            Dim List As New List(Of String)()
+            Dim Lines As New List(Of String)()
             Dim CmdOpen As New OpenFileDialog
             CmdOpen.Filter = "hex files (*.hex)|*.hex"
             If CmdOpen.ShowDialog() = DialogResult.OK Then
@@ -293,13 +293,13 @@ Public Class StartingForm
                 For ListCount = 0 To 29999    'reading up to 30000 lines of the hex file, empty lines are skipped
                     Line = r.ReadLine
                     If Not String.IsNullOrEmpty(Line) Then
-                        List.Add(Line)
+                        Lines.Add(Line)
                     End If
                 Next
                 End Using
                 ' Any exception from reading or parsing goes to the Catch, which marks the file as
                 ' not loaded.
-                MyBootloadFileParser.OpenHexFile(List)
+                MyBootloadFileParser.OpenHexFile(Lines)
 
                 InfoBox.WriteInfoText("Hex file loaded successfully.", 1)    ' Updating info on Bootload Info Windows
 
@@ -381,7 +381,7 @@ Public Class StartingForm
     End Sub
 
 
-    Sub ButtonConfigureAPWifiStep_Click(sender As System.Object, e As System.EventArgs) Handles ButtonConfigureAPWifi.Click
+    Sub ButtonConfigureAPWifi_Click(sender As System.Object, e As System.EventArgs) Handles ButtonConfigureAPWifi.Click
         Dim APTotalLength As Integer = TextBoxAPName.Text.Length + TextBoxAPPassword.Text.Length
 
         If Not MyApplicationState.USBCableConnected Then

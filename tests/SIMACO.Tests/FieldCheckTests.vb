@@ -33,7 +33,7 @@ Public Class FieldCheckTests
     Public Sub EmptyOrTooLongFieldsShowTheirMessageAndSendNothing()
         PlugBoard("mode wifi")
         Dim Station As Action = Sub() Form().ButtonConfigureStationWifi_Click(Nothing, EventArgs.Empty)
-        Dim AccessPoint As Action = Sub() Form().ButtonConfigureAPWifiStep_Click(Nothing, EventArgs.Empty)
+        Dim AccessPoint As Action = Sub() Form().ButtonConfigureAPWifi_Click(Nothing, EventArgs.Empty)
 
         SetFields("", "secret123", "", "longenough")
         Assert.Equal("Select or enter the access point name.", ShownMessage(Station))
@@ -56,6 +56,6 @@ Public Class FieldCheckTests
         Assert.Contains("before programming", ShownMessage(Sub() Form().ButtonProgramFirmware_Click(Nothing, EventArgs.Empty)))
         Assert.Contains("before configuring WiFi", ShownMessage(Sub() Form().ButtonFindAP_Click(Nothing, EventArgs.Empty)))
         Assert.Contains("before configuring WiFi", ShownMessage(Sub() Form().ButtonConfigureStationWifi_Click(Nothing, EventArgs.Empty)))
-        Assert.Contains("before configuring WiFi", ShownMessage(Sub() Form().ButtonConfigureAPWifiStep_Click(Nothing, EventArgs.Empty)))
+        Assert.Contains("before configuring WiFi", ShownMessage(Sub() Form().ButtonConfigureAPWifi_Click(Nothing, EventArgs.Empty)))
     End Sub
 End Class

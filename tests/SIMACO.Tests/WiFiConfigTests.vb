@@ -51,7 +51,7 @@ Public Class WiFiConfigTests
                    Form().TextBoxAPPassword.Text = "longenough"
                    Form().NumericUpDownWiFiChannel.Value = 6
                    Form().ComboBoxWiFiEncryption.SelectedIndex = 2
-                   Form().ButtonConfigureAPWifiStep_Click(Nothing, EventArgs.Empty)
+                   Form().ButtonConfigureAPWifi_Click(Nothing, EventArgs.Empty)
                End Sub)
         WaitFor(Function() InfoText().Contains(Done) Or InfoText().Contains("Failed"))
 
