@@ -79,9 +79,12 @@ Public Class FirmwareUpdateTests
                     Return Dialog IsNot Nothing
                 End Function)
         Dim Field As Func(Of String, Object) = Function(Name) GetType(FileDialog).GetField(Name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Dialog)
+        ' Into the file's folder first: the folder the dialog remembers from an earlier run may be gone.
         OnForm(Sub()
-                   CType(Field("fileNameComboBox"), ComboBox).Text = FileName
-                   CType(Field("openSaveButton"), Button).PerformClick()
+                   For Each Text As String In {Path.GetDirectoryName(FileName), FileName}
+                       CType(Field("fileNameComboBox"), ComboBox).Text = Text
+                       CType(Field("openSaveButton"), Button).PerformClick()
+                   Next
                End Sub)
         WaitFor(Function() OnForm(Function() Form().LabelHexFileName.Text = Path.GetFileName(FileName)))
     End Sub
